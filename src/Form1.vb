@@ -602,10 +602,11 @@ Public Class Form1
 
     End Sub
 
-    Private Sub TextBox1_KeyPress(ByVal KeyAscii As Integer)
+    Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles TextBox1.KeyPress
+        Dim KeyAscii As Integer = Asc(e.KeyChar)
         If KeyAscii <> 8 Then
             If InStr("0123456789", Chr(KeyAscii)) = 0 Then
-                KeyAscii = 0
+                e.Handled = True
             End If
         End If
     End Sub
