@@ -63,7 +63,7 @@ Public Class Form1
                 Try
                     ' Each layer file is a horizontal strip of 128-pixel-wide tiles, one tile per
                     ' variant.
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_heads.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_heads.bmp")
                     ' Pure green becomes transparent. Pixel (1,1) is then used as the background
                     ' sample in the copy test, so the corner of tile 0 must hold that green.
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
@@ -93,7 +93,7 @@ Public Class Form1
                     Next
 
                     'Second layer - eyes
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_eyes.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_eyes.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     ' Digits 3-4 pick the eyes. The wrap and copy are the same as for heads.
                     val = Mid(dna, 3, 2)
@@ -110,7 +110,7 @@ Public Class Form1
                     Next
 
                     'Third layer - noses
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_noses.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_noses.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     ' Digits 5-6 pick the nose.
                     val = Mid(dna, 5, 2)
@@ -127,7 +127,7 @@ Public Class Form1
                     Next
 
                     'Fourth layer - mouths
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_mouths.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_mouths.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     ' Digits 7-8 pick the mouth.
                     val = Mid(dna, 7, 2)
@@ -144,7 +144,7 @@ Public Class Form1
                     Next
 
                     'Fifth layer - hairs
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_hairs.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_hairs.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     ' Digits 9-10 pick the hair, drawn over the face parts placed before it.
                     val = Mid(dna, 9, 2)
@@ -161,7 +161,7 @@ Public Class Form1
                     Next
 
                     'Sixth layer - ears
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_ears.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_ears.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     ' Digits 11-12 pick the ears, drawn after the hair so they sit on top of it.
                     val = Mid(dna, 11, 2)
@@ -178,7 +178,7 @@ Public Class Form1
                     Next
 
                     'Seventh layer - misc
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_fem_misc.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_fem_misc.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     ' Digits 13-14 pick the misc layer, which is drawn last and so on top of all
                     ' others.
@@ -208,7 +208,7 @@ Public Class Form1
                 Try
                     ' Male strips use the same names without "_fem". The digit positions and copy
                     ' rules match the female branch.
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_heads.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_heads.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 1, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -224,7 +224,7 @@ Public Class Form1
                     Next
 
                     'Second layer - eyes
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_eyes.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_eyes.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 3, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -240,7 +240,7 @@ Public Class Form1
                     Next
 
                     'Third layer - noses
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_noses.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_noses.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 5, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -256,7 +256,7 @@ Public Class Form1
                     Next
 
                     'Fourth layer - mouths
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_mouths.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_mouths.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 7, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -272,7 +272,7 @@ Public Class Form1
                     Next
 
                     'Fifth layer - hairs
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_hairs.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_hairs.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 9, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -288,7 +288,7 @@ Public Class Form1
                     Next
 
                     'Sixth layer - ears
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_ears.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_ears.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 11, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -304,7 +304,7 @@ Public Class Form1
                     Next
 
                     'Seventh layer - misc
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\testface_misc.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\testface_misc.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 13, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -334,7 +334,7 @@ Public Class Form1
                 Try
                     ' Same strip layout and green key as the first group, so the tile width of 128
                     ' must hold here too.
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_heads.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_heads.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 1, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -350,7 +350,7 @@ Public Class Form1
                     Next
 
                     'Second layer - eyes
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_eyes.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_eyes.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 3, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -366,7 +366,7 @@ Public Class Form1
                     Next
 
                     'Third layer - noses
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_noses.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_noses.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 5, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -382,7 +382,7 @@ Public Class Form1
                     Next
 
                     'Fourth layer - mouths
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_mouths.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_mouths.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 7, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -398,7 +398,7 @@ Public Class Form1
                     Next
 
                     'Fifth layer - hairs
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_hairs.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_hairs.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 9, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -414,7 +414,7 @@ Public Class Form1
                     Next
 
                     'Sixth layer - ears
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_ears.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_ears.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 11, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -430,7 +430,7 @@ Public Class Form1
                     Next
 
                     'Seventh layer - misc
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_fem_misc.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_fem_misc.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 13, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -456,7 +456,7 @@ Public Class Form1
                 'First layer - heads
                 Try
                     ' Male dark strips, same layout and digit positions.
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_heads.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_heads.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 1, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -472,7 +472,7 @@ Public Class Form1
                     Next
 
                     'Second layer - eyes
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_eyes.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_eyes.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 3, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -488,7 +488,7 @@ Public Class Form1
                     Next
 
                     'Third layer - noses
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_noses.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_noses.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 5, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -504,7 +504,7 @@ Public Class Form1
                     Next
 
                     'Fourth layer - mouths
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_mouths.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_mouths.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 7, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -520,7 +520,7 @@ Public Class Form1
                     Next
 
                     'Fifth layer - hairs
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_hairs.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_hairs.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 9, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -536,7 +536,7 @@ Public Class Form1
                     Next
 
                     'Sixth layer - ears
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_ears.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_ears.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 11, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -552,7 +552,7 @@ Public Class Form1
                     Next
 
                     'Seventh layer - misc
-                    mybitmap = Image.FromFile("C:\Program Files\Paradox Entertainment\Crusader Kings\gfx\portraits\dark_misc.bmp")
+                    mybitmap = Image.FromFile(gamepath & "\gfx\portraits\dark_misc.bmp")
                     mybitmap.MakeTransparent(Color.FromArgb(0, 255, 0))
                     val = Mid(dna, 13, 2)
                     While val > mybitmap.Width / 128 - 1
@@ -595,7 +595,7 @@ Public Class Form1
             culture = "cuman"
         End If
 
-        pbg.Image = loadportrait("gamepath", TextBox1.Text, ComboBox1.Text, culture)
+        pbg.Image = loadportrait(gamepath, TextBox1.Text, ComboBox1.Text, culture)
 
         ' Hidden again only after pbg has its image, so the label covers the whole build.
         lblload.Visible = False
@@ -744,8 +744,8 @@ Public Class Form1
             Me.pRegKey = Me.pRegKey.OpenSubKey("SOFTWARE\\Paradox Entertainment\\Crusader Kings")
             gamepath = CStr(Me.pRegKey.GetValue("path"))
         Catch
-            ' On failure gamepath stays empty, so frame loads will look for files relative to the
-            ' drive root.
+            ' On failure gamepath stays empty, so layer and frame loads will look for files relative
+            ' to the drive root.
             MessageBox.Show("There was a problem locating your CK directory, please check the Debug menu and post your info to me at the Paradox boards")
         End Try
 

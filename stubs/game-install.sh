@@ -2,8 +2,8 @@
 # Stand-in for the game's install, which this program only reads from: lays out in folder DIR
 # the registry entry that Form1_Load opens and the layer strips and frames that Form1 loads,
 # each under the name that Form1.vb gives it, as placeholder art (24-bit BMP, pure green
-# background). Run the program with DIR as its working directory and MONO_REGISTRY_PATH=DIR/registry:
-# under Mono a Windows path such as C:\Dir\file.bmp is one file name in the working directory.
+# background). The install folder is DIR/game; run the program with MONO_REGISTRY_PATH=DIR/registry.
+# Under Mono only / separates folders, so DIR/game\gfx\portraits\file.bmp is one file name in DIR.
 # Usage: stubs/game-install.sh DIR
 set -euo pipefail
 IFS=$'\n'
@@ -11,10 +11,10 @@ form="$(cd "$(dirname "$0")/.." && pwd)/src/Form1.vb"
 mkdir -p "$1"
 cd "$1"
 
-strips=$(grep -o 'Image.FromFile("[^"]*' "$form" | cut -d'"' -f2)
-frames=$(grep -o 'gamepath & "[^"]*' "$form" | cut -d'"' -f2)
-install=$(head -n 1 <<<"$strips")
-install=${install%%\\gfx\\*}
+files=$(grep -o 'Image.FromFile(gamepath & "[^"]*' "$form" | cut -d'"' -f2)
+strips=$(grep -v frame_ <<<"$files")
+frames=$(grep frame_ <<<"$files")
+install=$PWD/game
 
 # The registry: one folder a key, names lower-case, and the install path as its value "path".
 key=$(grep -o 'OpenSubKey("[^"]*' "$form" | cut -d'"' -f2 | tr 'A-Z' 'a-z' | sed 's/\\\+/\//g')
@@ -39,7 +39,7 @@ for strip in $strips; do
     s=$((10 - 2 * t))
     draw+=(-fill "rgb($((r * s / 10)),$((g * s / 10)),$((b * s / 10)))" -draw "translate $((128 * t)),0 ${shape[$layer]}")
   done
-  convert -size 512x128 xc:'rgb(0,255,0)' +antialias "${draw[@]}" -type TrueColor "BMP3:$strip"
+  convert -size 512x128 xc:'rgb(0,255,0)' +antialias "${draw[@]}" -type TrueColor "BMP3:$install$strip"
 done
 
 # Frames: a border set in from the edge, so that pixel (1,1) stays green.

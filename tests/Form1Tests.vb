@@ -5,10 +5,11 @@
 Public Class Form1Tests
     Implements IDisposable
 
+    Shared ReadOnly standIn As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "standin")
+    Shared ReadOnly install As String = Path.Combine(standIn, "game")
+
     Shared Sub New()
-        Dim standIn = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "standin")
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(standIn, "registry"))
-        Directory.SetCurrentDirectory(standIn)
     End Sub
 
     ReadOnly form As New Portrait_Loader.Form1()
@@ -27,7 +28,7 @@ Public Class Form1Tests
     End Function
 
     Shared Function Strip(name As String) As Bitmap
-        Return Image.FromFile(Directory.GetFiles(".").Single(Function(f) f.EndsWith("\" & name)))
+        Return Image.FromFile(install & "\gfx\portraits\" & name)
     End Function
 
     Shared Sub AssertTile(portrait As Bitmap, strip As String, tile As Integer, x As Integer, y As Integer)
@@ -90,14 +91,14 @@ Public Class Form1Tests
 
     <Fact>
     Sub DnaPairAboveTheTileCountWrapsIntoTheStrip()
-        Dim portrait = form.loadportrait("", "05090000000000", "male", "english")
+        Dim portrait = form.loadportrait(install, "05090000000000", "male", "english")
         AssertTile(portrait, "testface_heads.bmp", 1, 64, 110)
         AssertTile(portrait, "testface_eyes.bmp", 1, 45, 55)
     End Sub
 
     <Fact>
     Sub LaterLayersPaintOverEarlierOnesAndGreenIsSkipped()
-        Dim portrait = form.loadportrait("", "00000000000000", "male", "cuman")
+        Dim portrait = form.loadportrait(install, "00000000000000", "male", "cuman")
         AssertTile(portrait, "dark_hairs.bmp", 0, 64, 30)
         AssertTile(portrait, "dark_ears.bmp", 0, 28, 70)
         AssertTile(portrait, "dark_heads.bmp", 0, 64, 110)
@@ -106,14 +107,14 @@ Public Class Form1Tests
 
     <Fact>
     Sub UnknownCultureOrGenderGivesNothing()
-        Assert.Null(form.loadportrait("", "00000000000000", "Male", "english"))
-        Assert.Null(form.loadportrait("", "00000000000000", "male", "elvish"))
+        Assert.Null(form.loadportrait(install, "00000000000000", "Male", "english"))
+        Assert.Null(form.loadportrait(install, "00000000000000", "male", "elvish"))
     End Sub
 
     <Fact>
     Sub EmptyOrShortDnaGivesABlankOrPartlyBuiltPortrait()
-        Assert.Equal(0, form.loadportrait("", "", "female", "english").GetPixel(64, 110).ToArgb())
-        Dim part = form.loadportrait("", "0102", "female", "english")
+        Assert.Equal(0, form.loadportrait(install, "", "female", "english").GetPixel(64, 110).ToArgb())
+        Dim part = form.loadportrait(install, "0102", "female", "english")
         AssertTile(part, "testface_fem_eyes.bmp", 2, 45, 55)
         AssertTile(part, "testface_fem_heads.bmp", 1, 64, 70)
     End Sub
