@@ -39,7 +39,7 @@ Public Class Form1
     ''' ears, misc. Each layer is picked by one two-digit pair of dna, so a full code has 14 digits.
     ''' The first culture list uses the "testface" strips and the second uses the "dark" ones. Any
     ''' other culture, or a gender other than exactly "female" or "male", falls through and returns
-    ''' Nothing. It is declared without As, so it returns Object and callers convert it on
+    ''' a blank image. It is declared without As, so it returns Object and callers convert it on
     ''' assignment.
     ''' </summary>
     Public Function loadportrait(ByVal gamepath As String, ByVal dna As String, _
@@ -577,6 +577,8 @@ Public Class Form1
             End If
 
         End If
+
+        Return bitmap2
 
     End Function
 

@@ -106,9 +106,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Sub UnknownCultureOrGenderGivesNothing()
-        Assert.Null(form.loadportrait(install, "00000000000000", "Male", "english"))
-        Assert.Null(form.loadportrait(install, "00000000000000", "male", "elvish"))
+    Sub UnknownCultureOrGenderGivesABlankPortraitThatFramesStillCover()
+        Assert.Equal(0, form.loadportrait(install, "00000000000000", "male", "elvish").GetPixel(64, 110).ToArgb())
+        form.Controls("ComboBox1").Text = "Male"
+        Dim portrait = Click("Button4")
+        Assert.Equal(Strip("frame_duke.bmp").GetPixel(6, 64), portrait.GetPixel(6, 64))
+        Assert.Equal(0, portrait.GetPixel(64, 110).ToArgb())
     End Sub
 
     <Fact>
