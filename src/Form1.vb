@@ -9,6 +9,7 @@ Public Class Form1
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
+        Randomize()
 
     End Sub
 
