@@ -624,8 +624,13 @@ Public Class Form1
         Me.Refresh()
 
         ' gamepath must be the install folder without a trailing backslash, because the relative
-        ' part starts with one.
-        frame = Image.FromFile(gamepath & "\gfx\portraits\frame_count.bmp")
+        ' part starts with one. A frame that cannot be read is replaced by a blank one, so the
+        ' portrait is shown unframed.
+        Try
+            frame = Image.FromFile(gamepath & "\gfx\portraits\frame_count.bmp")
+        Catch
+            frame = New Bitmap(128, 128)
+        End Try
         ' Pure green in the frame becomes transparent. Pixel (1,1) of the frame then acts as its
         ' background sample below.
         frame.MakeTransparent(Color.FromArgb(0, 255, 0))
@@ -667,7 +672,11 @@ Public Class Form1
         Me.Refresh()
 
         ' Same path rule as the count frame: no trailing backslash on gamepath.
-        frame = Image.FromFile(gamepath & "\gfx\portraits\frame_duke.bmp")
+        Try
+            frame = Image.FromFile(gamepath & "\gfx\portraits\frame_duke.bmp")
+        Catch
+            frame = New Bitmap(128, 128)
+        End Try
         frame.MakeTransparent(Color.FromArgb(0, 255, 0))
 
         If ComboBox2.Text = "European" Then
@@ -702,7 +711,11 @@ Public Class Form1
         Me.Refresh()
 
         ' Same path rule as the other frames.
-        frame = Image.FromFile(gamepath & "\gfx\portraits\frame_king.bmp")
+        Try
+            frame = Image.FromFile(gamepath & "\gfx\portraits\frame_king.bmp")
+        Catch
+            frame = New Bitmap(128, 128)
+        End Try
         frame.MakeTransparent(Color.FromArgb(0, 255, 0))
 
         If ComboBox2.Text = "European" Then

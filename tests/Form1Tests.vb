@@ -90,6 +90,13 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Sub RankButtonWithAWrongGamepathShowsABlankPortrait()
+        GetType(Portrait_Loader.Form1).GetField("gamepath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, install & "x")
+        form.Controls("TextBox1").Text = "01000000000000"
+        Assert.Equal(0, Click("Button5").GetPixel(6, 64).ToArgb())
+    End Sub
+
+    <Fact>
     Sub DnaPairAboveTheTileCountWrapsIntoTheStrip()
         Dim portrait = form.loadportrait(install, "05090000000000", "male", "english")
         AssertTile(portrait, "testface_heads.bmp", 1, 64, 110)
