@@ -757,7 +757,7 @@ Public Class Form1
             Me.Refresh()
             ' If the subkey is absent, OpenSubKey returns Nothing and the next line throws. That
             ' exception lands in the Catch.
-            Me.pRegKey = Me.pRegKey.OpenSubKey("SOFTWARE\\Paradox Entertainment\\Crusader Kings")
+            Me.pRegKey = Me.pRegKey.OpenSubKey("SOFTWARE\Paradox Entertainment\Crusader Kings")
             gamepath = CStr(Me.pRegKey.GetValue("path"))
         Catch
             ' On failure gamepath stays empty, so layer and frame loads will look for files relative
